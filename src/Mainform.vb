@@ -156,7 +156,7 @@ Public Class MainForm
                         db_crypt = Nothing
                         db_data = Private_Entry.getOutputData
                         db_data_file.setFilePath = Replace(Private_Entry.getFilePath, ".ini", "_crypt.ini")
-                        db_crypt = getEncodeString(db_data, "DB_ENCRYPTION_KEY_PLACEHOLDER")
+                        db_crypt = getEncodeString(db_data, db_encypte_pw)
                         db_data_file.setOutputData = db_crypt
                         db_data_file.writeData()
                     End If
@@ -398,10 +398,9 @@ Public Class MainForm
             lblStatusValue.Text = Math.Round(100) & "%"
             lblTimeRemain.Text = time_remain_name & "-"
             lblItems.Text = ""
-            ' Success needs no error and at least one of update or upload allowed. In the other
-            ' branch the messages are set one after another, and the error text is set last, so it
-            ' wins.
-            If Not error_flag And (update_anaible_flag Or upload_anaible_flag) Then
+            ' Success needs no error and neither update nor upload locked. In the other branch the
+            ' lock messages are set one after another, and the error text is set last, so it wins.
+            If Not error_flag And update_anaible_flag And upload_anaible_flag Then
                 lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "25")
                 Me.Refresh()
 

@@ -33,7 +33,7 @@ Module Skinizer
     ''' </summary>
     Private Function getImageFromFile(ByVal img_path As String) As Image
         Try
-            Return Image.FromFile(img_path)
+            Return New Bitmap(Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(img_path))))
         Catch ex As Exception
             Return Nothing
         End Try

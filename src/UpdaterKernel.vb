@@ -352,7 +352,7 @@ Module UpdaterKernel
 
             MainForm.pbStatusLine.Value = 0
 
-            ftp_file_list = FTP_File_List.getFtp_file_list
+            ftp_file_list = GlobalVariable.FTP_File_List.getFtp_file_list
 
             ProgramLog.addMessage("035 - Kopieren. Starte das Kopieren der Dateien.")
 
@@ -371,7 +371,7 @@ Module UpdaterKernel
                             MainForm.lblNeedUpdate.Text = need_update_name & need_update_counter
 
                             Try
-                                dateiname = Replace(dateiname, "/", "\")
+                                dateiname = base_path & Replace(Mid(dateiname, Len(base_path) + 1), "/", "\")
 
                                 If Not isDirExist(dateiname) Then
                                     If Not makeDirectory(dateiname) Then
