@@ -4,16 +4,16 @@ Module DataConverter
     ''' Return given value formated for Singles (currency)
     ''' </summary>
     Public Function getSingleFormatFromString(ByVal value As String) As Single
-        Return Convert.ToSingle(Trim(Replace(value, ".", ",")))
+        Return Convert.ToSingle(Trim(Replace(value, ",", ".")), Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>
     ''' Returns the Unix Timestamp of a given DateTime
     ''' </summary>
-    Public Function getTimestamp(ByVal fromDateTime As DateTime) As Integer
+    Public Function getTimestamp(ByVal fromDateTime As DateTime) As Long
         Dim startDate As New DateTime(1970, 1, 1, 0, 0, 0, 0)
         Dim span As TimeSpan = fromDateTime.Subtract(startDate)
-        Return CInt(Math.Abs(span.TotalSeconds))
+        Return CLng(span.TotalSeconds)
     End Function
 
     ''' <summary>
@@ -68,6 +68,7 @@ Module DataConverter
                     i -= 1
                 End If
             Next
+            Return True
         End If
 
     End Function

@@ -131,14 +131,16 @@ Public Class DataIO
         Dim fstream As FileStream = Nothing
         Dim oldFStream As Exception
         Try
-            ' Create truncates an existing file; if neither path opens, nothing is written and no
-            ' error is raised.
+            ' Create truncates an existing file; if neither path opens, nothing is written, the
+            ' error is logged and error_flag is set.
             fstream = New FileStream(file_path, FileMode.Create, FileAccess.Write, FileShare.Read)
         Catch fex As Exception
             oldFStream = fex
             Try
                 fstream = New FileStream(new_path, FileMode.Create, FileAccess.Write, FileShare.Read)
             Catch fex2 As Exception
+                GlobalVariable.ProgramLog.addMessage("1003 - Schreiben. FEHLER! Schreiben ist nicht möglich! Datei: '" & file_path & "'")
+                GlobalVariable.error_flag = True
                 Return
             End Try
         End Try

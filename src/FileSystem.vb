@@ -16,6 +16,9 @@ Module FileSystem
                             Dim parsed_dirs As String = Right(file, file.Length - (InStrRev(file, "\")))
                             strCheck &= parsed_dirs & vbNewLine
                         Next
+                        strCheck = Left(strCheck, strCheck.Length - vbNewLine.Length)
+                    ElseIf sDir.Length = 0 Then
+                        Return sDir
                     Else
                         strCheck = Right(sDir(0), sDir(0).Length - (InStrRev(sDir(0), "\")))
                     End If

@@ -9,8 +9,8 @@ Public Class MainForm
     Private error_area As Short = 1
 
     ''' <summary>
-    ''' All startup work runs in this one Try. Any exception only writes the log, and the form stays
-    ''' open with whatever had been set up by then.
+    ''' All startup work runs in this one Try. Any exception is shown and logged, and the program
+    ''' ends like on the other startup errors.
     ''' </summary>
     Private Sub MainForm_Load() Handles Me.Load
         Try
@@ -225,7 +225,10 @@ Public Class MainForm
             End If
             ProgramLog.addMessage(error_area & "06 - Starte Programm - Start war erfolgreich.")
         Catch ex As Exception
+            MsgBox("Error: " & vbCrLf & vbCrLf & "  • " & ex.Message, MsgBoxStyle.Critical, program_name)
+            ProgramLog.addMessage(error_area & "20 - FEHLER! Globaler Fehler beim Start! " & ex.Message)
             ProgramLog.writeLogFile()
+            End
         End Try
     End Sub
 

@@ -130,7 +130,7 @@ Module UpdaterKernel
                     If parsed_data.Length >= 1 Then
                         Update_List(counter_temp).setAction_type = Trim(parsed_data(0))
 
-                        If parsed_data(0) = "INSERT" Or parsed_data(0) = "INSERT_BEFOR" Or parsed_data(0) = "INSERT_AFTER" Or parsed_data(0) = "UPDATE" Or parsed_data(0) = "UPLOAD" Then
+                        If Trim(parsed_data(0)) = "INSERT" Or Trim(parsed_data(0)) = "INSERT_BEFOR" Or Trim(parsed_data(0)) = "INSERT_AFTER" Or Trim(parsed_data(0)) = "UPDATE" Or Trim(parsed_data(0)) = "UPLOAD" Then
                             protocol_insert_counter += 1
                         End If
                     End If
@@ -232,6 +232,7 @@ Module UpdaterKernel
         Dim ftp_file_subdir_temp As String = Nothing
         Dim ftp_file_name_temp As String = Nothing
         Dim file_is_privat As Boolean = False
+        Dim file_marker_temp As String = Nothing
 
         Try
             ProgramLog.addMessage("031 - Download. Starte Download.")
@@ -254,11 +255,12 @@ Module UpdaterKernel
                             If privateentryuse = True Then
                                 If InStr(LCase(ftp_file.getFtp_file_name), LCase(privateentrymarker)) > 0 Then
                                     file_is_privat = True
+                                    file_marker_temp = Mid(ftp_file.getFtp_file_name, InStr(LCase(ftp_file.getFtp_file_name), LCase(privateentrymarker)), Len(privateentrymarker))
                                 Else
                                     file_is_privat = False
                                 End If
 
-                                ftp_file.setFtp_file_name = Replace(ftp_file.getFtp_file_name, privateentrymarker, "")
+                                ftp_file.setFtp_file_name = Replace(ftp_file.getFtp_file_name, privateentrymarker, "", , , CompareMethod.Text)
                             End If
 
                             local_file = base_path & "\" & IIf(Not ftp_file.getFtp_file_subdir = Nothing, ftp_file.getFtp_file_subdir & "\", "") & ftp_file.getFtp_file_name
@@ -281,7 +283,7 @@ Module UpdaterKernel
                                 ftp_file_subdir_temp = Replace(ftp_file.getFtp_file_subdir, "/", "aaandtzzz") & "aaandtzzz"
 
                                 If privateentryuse = True And file_is_privat = True Then
-                                    ftp_file_name_temp = privateentrymarker & ftp_file.getFtp_file_name
+                                    ftp_file_name_temp = file_marker_temp & ftp_file.getFtp_file_name
                                 Else
                                     ftp_file_name_temp = ftp_file.getFtp_file_name
                                 End If

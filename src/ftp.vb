@@ -107,14 +107,15 @@ Public Class FTP
 
     'Funktionen & Methoden:
 
-    'Gibt das Array element zurück, welches mit der Datei file_name geht. Ist der rückgabewert 'nothing', dann wurde kein Element gefunden
+    'Gibt das Array element zurück, welches mit der Datei file_name geht. Ist der rückgabewert -1, dann wurde kein Element gefunden
     Public Function getIndexForFtpFileInfo(ByVal file_name As String) As Long
         ' Returns the index of the first entry whose name equals file_name. Returns -1 when no
-        ' list has been set.
+        ' list has been set or no entry matches.
         If IsArray(ftp_file_list) Then
             Dim i As Long
+            getIndexForFtpFileInfo = -1
             For i = 0 To ftp_file_list.Length - 1
-                If ftp_file_list(CInt(i)).getFtp_file_name = file_name Then
+                If Not ftp_file_list(CInt(i)) Is Nothing AndAlso ftp_file_list(CInt(i)).getFtp_file_name = file_name Then
                     getIndexForFtpFileInfo = i
                     Exit For
                 End If
@@ -128,11 +129,13 @@ Public Class FTP
     Public Function ftpUpload() As Boolean
         Dim func_error As Boolean = False
         Try
-            ' Backslashes in the online path become "/" for the URL. Failures are logged as 046
-            ' and not rethrown.
+            ' Backslashes in the online path become "/" for the URL. Failures are logged as 046,
+            ' set error_flag and return False.
             My.Computer.Network.UploadFile(getFtp_offline_file, "ftp://" & getFtp_adress & "/" & Replace(getFtp_online_file, "\", "/"), getFtp_user, getFtp_password)
+            Return True
         Catch ex As Exception
             'log erstellen!
+            error_flag = True
             ProgramLog.addMessage("046 - Modul Upload. FEHLER! Globaler Fehler im Modul ftpUpload! Datei: '" & getFtp_offline_file & "'")
         End Try
     End Function
@@ -168,7 +171,9 @@ Public Class FTP
             ' completed.
             stream.Close()
             ftpresponse = CType(ftpRequest.GetResponse(), System.Net.FtpWebResponse)
+            Return True
         Catch ex As Exception
+            error_flag = True
             ProgramLog.addMessage("048 - Modul Upload (WEB). FEHLER! Globaler Fehler im Modul ftpUploadWeb! Datei: '" & getFtp_offline_file & "'")
         Finally
             ' Closes whatever was opened. Each object may still be Nothing if the failure came
@@ -189,10 +194,15 @@ Public Class FTP
     Public Function ftpDownload() As Boolean
         Dim func_error As Boolean = False
         Try
-            ' The online path goes into the URL unchanged here, so it must already use "/".
-            My.Computer.Network.DownloadFile("ftp://" & getFtp_adress & "/" & getFtp_online_file, getFtp_offline_file, getFtp_user, getFtp_password)
+            ' The online path goes into the URL unchanged here, so it must already use "/". A file
+            ' left at the local path by an earlier run is replaced.
+            My.Computer.Network.DownloadFile("ftp://" & getFtp_adress & "/" & getFtp_online_file, getFtp_offline_file, getFtp_user, getFtp_password, False, 100000, True)
+            Return True
         Catch ex As Exception
             'log erstellen!
+            ' A failed transfer sets error_flag and leaves no partial local file.
+            If isFileExist(getFtp_offline_file) Then System.IO.File.Delete(getFtp_offline_file)
+            error_flag = True
             ProgramLog.addMessage("045 - Modul Download. FEHLER! Globaler Fehler im Modul ftpDownload! Datei: '" & getFtp_offline_file & "'")
         End Try
     End Function
@@ -210,8 +220,8 @@ Public Class FTP
             ftpRequest.Method = System.Net.WebRequestMethods.Ftp.DownloadFile
             Using ftpResponse As System.Net.FtpWebResponse = CType(ftpRequest.GetResponse(), System.Net.FtpWebResponse)
                 Using sm As System.IO.Stream = ftpResponse.GetResponseStream()
-                    ' FileMode.Create overwrites an existing local file, and a failed transfer can
-                    ' leave it partly written.
+                    ' FileMode.Create overwrites an existing local file. A failed transfer deletes
+                    ' it below.
                     Using fs As New System.IO.FileStream(getFtp_offline_file, System.IO.FileMode.Create)
                         ' Upper bound 2047 gives a 2048-byte buffer. The final pass writes 0
                         ' bytes, which changes nothing.
@@ -229,7 +239,10 @@ Public Class FTP
                 End Using
                 ftpResponse.Close()
             End Using
+            Return True
         Catch ex As Exception
+            If isFileExist(getFtp_offline_file) Then System.IO.File.Delete(getFtp_offline_file)
+            error_flag = True
             ProgramLog.addMessage("047 - Modul Download (WEB). FEHLER! Globaler Fehler im Modul ftpDownloadWeb! Datei: '" & getFtp_offline_file & "'")
         End Try
     End Function
@@ -294,15 +307,18 @@ Public Class FTP
                                 ' into 10 tokens. These are permission, links, user, group, size,
                                 ' two date parts, time or year, subdir and name. Any other count
                                 ' leaves the date at construction time and the subdir Nothing.
+                                ' The English month names are read the same under any culture.
                                 If InStr(file_list(7), ":") Then
-                                    ' A time instead of a year means the current year is assumed
-                                    ' and seconds are 00. For example, tokens "Mar", "5", "12:30"
-                                    ' give "#Mar/5/<this year> 12:30:00#".
-                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = CDate("#" & file_list(5) & "/" & file_list(6) & "/" & CStr(Now.Year) & " " & file_list(7) & ":00#")
+                                    ' A time instead of a year means the last six months: the
+                                    ' current year, or the one before for a date still ahead, and
+                                    ' seconds 00. For example, tokens "Mar", "5", "12:30" give
+                                    ' "Mar/5/<this year> 12:30:00".
+                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = Date.Parse(file_list(5) & "/" & file_list(6) & "/" & CStr(Now.Year) & " " & file_list(7) & ":00", Globalization.CultureInfo.InvariantCulture)
+                                    If file_array_ftp(CInt(arr_element_ftp)).getFtp_file_date > Now.AddDays(1) Then file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = file_array_ftp(CInt(arr_element_ftp)).getFtp_file_date.AddYears(-1)
                                 Else
                                     ' The year form carries no time, so a fixed 01:00:00 AM is
                                     ' used.
-                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = CDate("#" & file_list(5) & "/" & file_list(6) & "/" & file_list(7) & " 01:00:00 AM#")
+                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = Date.Parse(file_list(5) & "/" & file_list(6) & "/" & file_list(7) & " 01:00:00 AM", Globalization.CultureInfo.InvariantCulture)
                                 End If
                                 ' "none" is the placeholder ftpGetOnlyFiles inserts for root-level
                                 ' files, so those keep subdir Nothing.
@@ -341,15 +357,15 @@ Public Class FTP
                         Dim partline As String() = Split(fileentry, " ")
                         If IsArray(partline) Then
                             DataConverter.killEmptyArrayTokens(partline)
-                            ' A directory is an entry with size token 0 and a "d" in the
-                            ' permission token. Entries of size 0 without "d" are dropped by both
-                            ' branches.
-                            If (CInt(partline(4)) = 0 And InStr(partline(0), "d") > 0) Then
+                            ' A directory is an entry with a "d" in the permission token, whatever
+                            ' size the server gives it. Entries of size 0 without "d", and lines
+                            ' of fewer than five tokens such as a "total" header, are dropped.
+                            If partline.Length > 4 AndAlso InStr(partline(0), "d") > 0 Then
                                 ' The child URL is parent URL plus name plus "/", so the URL
                                 ' passed in must end in "/". The subdir path grows as "" then "a"
                                 ' then "a/b".
                                 ftpGetOnlyFiles(file_array, ftp_adress & partline(partline.GetUpperBound(0)) & "/", ftp_sub_dir & IIf(ftp_sub_dir <> Nothing, "/", "") & partline(partline.GetUpperBound(0)), ftp_user, ftp_password)
-                            ElseIf CInt(partline(4)) > 0 Then
+                            ElseIf partline.Length > 4 AndAlso CLng(partline(4)) > 0 Then
                                 ' Files below a folder matched in upload_dirs are not listed. Root
                                 ' files are always listed because checkForUploadDir returns False
                                 ' for an empty subdir.

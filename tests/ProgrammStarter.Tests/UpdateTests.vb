@@ -69,6 +69,50 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub ADownloadUploadOrEditThatFailsEndsTheUpdateWithAnError()
+        NewProgramFolder()
+        Dim failed As String = Text("10") & " - " & Text("11")
+        ' the listing's last word is taken as the name, so "notes.txt" is asked for and isn't there
+        RunUpdate("INSERT;;;;b;none.ini;;;a", "my notes.txt")
+        Assert.Equal(failed, MainWindow.lblProcessName.Text)
+
+        Dim folder As String = NewProgramFolder()
+        upload_dirs = {"profile"}
+        WriteFile(Path.Combine(folder, "profile", "game.sav"), "progress")
+        MainWindow.chkUploadAllowed.Checked = True
+        RunUpdate("INSERT;;;;b;none.ini;;;a")
+        Assert.Equal(failed, MainWindow.lblProcessName.Text)
+
+        WriteFile(Path.Combine(NewProgramFolder(), "main.ini"), "version=1")
+        Using held_by_main_program As New FileStream(Path.Combine(base_path, "main.ini"), FileMode.Open, FileAccess.ReadWrite, FileShare.Read)
+            RunUpdate("INSERT;;;;version=2;main.ini;;;version=1")
+        End Using
+        Assert.Equal(failed, MainWindow.lblProcessName.Text)
+    End Sub
+
+    <Fact>
+    Public Sub TheServerListingKeepsSizesOver2GBAndYearFormDates()
+        Dim server_folder As String = NewProgramFolder() & "_server"
+        WriteFile(Path.Combine(server_folder, "Files", "old.txt"), "old")
+        File.SetLastWriteTimeUtc(Path.Combine(server_folder, "Files", "old.txt"), New Date(2020, 10, 5, 12, 0, 0))
+        Using big As New FileStream(Path.Combine(server_folder, "Files", "big.dat"), FileMode.Create)
+            big.SetLength(3L * 1024 * 1024 * 1024)
+        End Using
+        Dim server As Process = StartFtpServer(server_folder)
+        Try
+            error_flag = False
+            getFtpFileList()
+        Finally
+            server.Kill()
+        End Try
+
+        Assert.False(error_flag)
+        Dim listed As Dictionary(Of String, FTPFileInfo) = FTP_File_List.getFtp_file_list.Cast(Of FTPFileInfo).ToDictionary(Function(entry) entry.getFtp_file_name)
+        Assert.Equal(3L * 1024 * 1024 * 1024, listed("big.dat").getFtp_file_size)
+        Assert.Equal(New Date(2020, 10, 5, 1, 0, 0), listed("old.txt").getFtp_file_date)
+    End Sub
+
+    <Fact>
     Public Sub AnUnreachableServerEndsWithAnErrorAndWritesTheLog()
         Dim folder As String = NewProgramFolder()
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
