@@ -5,14 +5,14 @@ Public Class DataIO
     Private file_path As String
     Private new_path As String
     Private output_data As String
-    Private parserd_data() As String
-    Private parserd_key_value(,) As String
+    Private parsed_data() As String
+    Private parsed_key_value(,) As String
     Public Sub New()
         file_path = Nothing
         new_path = Nothing
         output_data = Nothing
-        parserd_data = Nothing
-        parserd_key_value = Nothing
+        parsed_data = Nothing
+        parsed_key_value = Nothing
     End Sub
 
 #Region " ReadOnly Properties "
@@ -34,15 +34,15 @@ Public Class DataIO
         End Get
     End Property
 
-    Public ReadOnly Property getParserdData() As Array
+    Public ReadOnly Property getParsedData() As Array
         Get
-            Return parserd_data
+            Return parsed_data
         End Get
     End Property
 
-    Public ReadOnly Property getParserdByKeyValue() As Array
+    Public ReadOnly Property getParsedByKeyValue() As Array
         Get
-            Return parserd_key_value
+            Return parsed_key_value
         End Get
     End Property
 #End Region
@@ -73,15 +73,15 @@ Public Class DataIO
         End Set
     End Property
 
-    Public WriteOnly Property setParserdData() As Array
+    Public WriteOnly Property setParsedData() As Array
         Set(ByVal value As Array)
-            parserd_data = value
+            parsed_data = value
         End Set
     End Property
 
-    Public WriteOnly Property setParserdByKeyValue() As Array
+    Public WriteOnly Property setParsedByKeyValue() As Array
         Set(ByVal value As Array)
-            parserd_key_value = value
+            parsed_key_value = value
         End Set
     End Property
 #End Region

@@ -5,19 +5,19 @@ Module Localizer
         MainForm.Text = GlobalVariable.program_name
         MainForm.lblProgramName.Text = GlobalVariable.program_main_name
 
-        MainForm.lblUploadAllowed.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "35")
-        MainForm.cmdClose.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "0")
-        MainForm.cmdUpdate.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "1")
-        MainForm.cmdProgramStart.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "2")
-        GlobalVariable.task_name = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "24") & ": "
-        GlobalVariable.need_update_name = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "30") & ": "
-        GlobalVariable.time_remain_name = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "36") & ": "
+        MainForm.lblUploadAllowed.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "35")
+        MainForm.cmdClose.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "0")
+        MainForm.cmdUpdate.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "1")
+        MainForm.cmdProgramStart.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "2")
+        GlobalVariable.task_name = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "24") & ": "
+        GlobalVariable.need_update_name = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "30") & ": "
+        GlobalVariable.time_remain_name = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "36") & ": "
 
-        LoginForm.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "42") & " • " & GlobalVariable.program_name
-        LoginForm.lblUsername.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "38")
-        LoginForm.lblPassword.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "39")
-        LoginForm.cmdOK.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "40")
-        LoginForm.cmdCancel.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, "41")
+        LoginForm.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "42") & " • " & GlobalVariable.program_name
+        LoginForm.lblUsername.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "38")
+        LoginForm.lblPassword.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "39")
+        LoginForm.cmdOK.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "40")
+        LoginForm.cmdCancel.Text = StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, "41")
 
     End Sub
 

@@ -6,10 +6,10 @@ Public Class LoginForm
     ''' countdown starts as after a successful check in MainForm_Load.
     ''' </summary>
     Private Sub cmdOK_Click() Handles cmdOK.Click
-        Dim stored_value As String = getConfigValueByKey(Private_Entry.getParserdByKeyValue, txtUsername.Text)
+        Dim stored_value As String = getConfigValueByKey(Private_Entry.getParsedByKeyValue, txtUsername.Text)
 
         If txtUsername.Text = Nothing Or txtPassword.Text = Nothing Or stored_value = Nothing Or Not LCase(stored_value) = LCase(getMD5Web(txtPassword.Text)) Then
-            MsgBox(getConfigValueByKey(Localization.getParserdByKeyValue, "10") & ":" & vbCrLf & vbCrLf & _
+            MsgBox(getConfigValueByKey(Localization.getParsedByKeyValue, "10") & ":" & vbCrLf & vbCrLf & _
                    "  • " & lblUsername.Text & " / " & lblPassword.Text, MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         End If

@@ -58,8 +58,8 @@ Public Class MainForm
                 End If
             End If
             ' Parsing must follow the decode step so that both views are built from plain text.
-            Main_Config.setParserdData = Split(Main_Config.getOutputData, vbCrLf)
-            Main_Config.setParserdByKeyValue = splitStringByKeyValue(Main_Config.getOutputData, vbCrLf)
+            Main_Config.setParsedData = Split(Main_Config.getOutputData, vbCrLf)
+            Main_Config.setParsedByKeyValue = splitStringByKeyValue(Main_Config.getOutputData, vbCrLf)
 
             ' Optionen laden
             loadAllOptions()
@@ -75,9 +75,9 @@ Public Class MainForm
             If Program_Main_Config.getOutputData = Nothing Then
                 lang_mainprogram = Nothing
             Else
-                Program_Main_Config.setParserdData = Split(Program_Main_Config.getOutputData, vbCrLf)
-                Program_Main_Config.setParserdByKeyValue = splitStringByKeyValue(Program_Main_Config.getOutputData, vbCrLf)
-                lang_mainprogram = getConfigValueByKey(Program_Main_Config.getParserdByKeyValue, program_location_key)
+                Program_Main_Config.setParsedData = Split(Program_Main_Config.getOutputData, vbCrLf)
+                Program_Main_Config.setParsedByKeyValue = splitStringByKeyValue(Program_Main_Config.getOutputData, vbCrLf)
+                lang_mainprogram = getConfigValueByKey(Program_Main_Config.getParsedByKeyValue, program_location_key)
             End If
 
             ' Sprache setzten
@@ -103,8 +103,8 @@ Public Class MainForm
                     End
                 End If
             End If
-            Localization.setParserdData = Split(Localization.getOutputData, vbCrLf)
-            Localization.setParserdByKeyValue = splitStringByKeyValue(Localization.getOutputData, vbCrLf)
+            Localization.setParsedData = Split(Localization.getOutputData, vbCrLf)
+            Localization.setParsedByKeyValue = splitStringByKeyValue(Localization.getOutputData, vbCrLf)
 
             startLocalization()
 
@@ -119,8 +119,8 @@ Public Class MainForm
                 ProgramLog.addMessage(error_area & "04 - FEHLER! Skindatei 'style.ini' fehlt!")
                 End
             End If
-            Skinization.setParserdData = Split(Skinization.getOutputData, vbCrLf)
-            Skinization.setParserdByKeyValue = splitStringByKeyValue(Skinization.getOutputData, vbCrLf)
+            Skinization.setParsedData = Split(Skinization.getOutputData, vbCrLf)
+            Skinization.setParsedByKeyValue = splitStringByKeyValue(Skinization.getOutputData, vbCrLf)
 
             startSkinization()
 
@@ -161,8 +161,8 @@ Public Class MainForm
                         db_data_file.writeData()
                     End If
                 End If
-                Private_Entry.setParserdData = Split(Private_Entry.getOutputData, vbCrLf)
-                Private_Entry.setParserdByKeyValue = splitStringByKeyValue(Private_Entry.getOutputData, vbCrLf)
+                Private_Entry.setParsedData = Split(Private_Entry.getOutputData, vbCrLf)
+                Private_Entry.setParsedByKeyValue = splitStringByKeyValue(Private_Entry.getOutputData, vbCrLf)
 
             End If
 
@@ -205,7 +205,7 @@ Public Class MainForm
                 Dim privateusername As String
 
                 privateusername = Nothing
-                privateusername = getConfigValueByKey(Private_Entry.getParserdByKeyValue, privateentryuser)
+                privateusername = getConfigValueByKey(Private_Entry.getParsedByKeyValue, privateentryuser)
 
                 ' If the check fails or no value is stored, the login form is shown and the
                 ' countdown timer stays off here.
@@ -241,14 +241,14 @@ Public Class MainForm
         ' The program-start countdown runs once an update has completed, or when no automatic
         ' update or upload is configured.
         If (update_completed_flag Or (Not automatic_upload And Not automatic_update)) And automatic_programmstart Then
-            lblItems.Text = String.Format(getConfigValueByKey(Localization.getParserdByKeyValue, "27"), (current_systemtimer / 1000))
+            lblItems.Text = String.Format(getConfigValueByKey(Localization.getParsedByKeyValue, "27"), (current_systemtimer / 1000))
             If current_systemtimer <= 0 Then
                 ' Clearing the flag keeps cmdProgramStart_Click from asking for confirmation.
                 run_update_flag = False
                 cmdProgramStart_Click()
             End If
         ElseIf (Not update_completed_flag And (automatic_update Or automatic_upload)) Then
-            lblItems.Text = String.Format(getConfigValueByKey(Localization.getParserdByKeyValue, "26"), (current_systemtimer / 1000))
+            lblItems.Text = String.Format(getConfigValueByKey(Localization.getParsedByKeyValue, "26"), (current_systemtimer / 1000))
             If current_systemtimer <= 0 Then
                 cmdUpdate_Click()
             End If
@@ -271,8 +271,8 @@ Public Class MainForm
         If run_update_flag Then
             Dim messagestring As String
 
-            messagestring = getConfigValueByKey(Localization.getParserdByKeyValue, "7")
-            If MsgBox(messagestring, MsgBoxStyle.YesNo, getConfigValueByKey(Localization.getParserdByKeyValue, "15")) = MsgBoxResult.Yes Then
+            messagestring = getConfigValueByKey(Localization.getParsedByKeyValue, "7")
+            If MsgBox(messagestring, MsgBoxStyle.YesNo, getConfigValueByKey(Localization.getParsedByKeyValue, "15")) = MsgBoxResult.Yes Then
                 If isDirExist(base_path & "\" & update_temp_path) And update_completed_flag Then Directory.Delete(base_path & "\" & update_temp_path, True)
                 timerControler.Enabled = False
                 current_systemtimer = systemtimer
@@ -295,8 +295,8 @@ Public Class MainForm
         If run_update_flag Then
             Dim messagestring As String
 
-            messagestring = getConfigValueByKey(Localization.getParserdByKeyValue, "7")
-            If Not MsgBox(messagestring, MsgBoxStyle.YesNo, getConfigValueByKey(Localization.getParserdByKeyValue, "15")) = MsgBoxResult.Yes Then
+            messagestring = getConfigValueByKey(Localization.getParsedByKeyValue, "7")
+            If Not MsgBox(messagestring, MsgBoxStyle.YesNo, getConfigValueByKey(Localization.getParsedByKeyValue, "15")) = MsgBoxResult.Yes Then
                 Exit Sub
             End If
         End If
@@ -309,7 +309,7 @@ Public Class MainForm
             Shell(program_base_exe, AppWinStyle.NormalFocus)
             End
         Else
-            lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParserdByKeyValue, "33")
+            lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "33")
             Me.Refresh()
         End If
     End Sub
@@ -337,8 +337,8 @@ Public Class MainForm
         current_systemtimer = systemtimer
         ' This empties the change list left by any earlier run.
         Array.Resize(Update_List, 0)
-        lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "3")
-        lblItems.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "19")
+        lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "3")
+        lblItems.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "19")
         pbStatusLine.Value = Nothing
         pbStatusAll.Value = Nothing
         lblStatusValue.Text = "0%"
@@ -356,9 +356,9 @@ Public Class MainForm
             Directory.CreateDirectory(base_path & "\" & update_temp_path)
         End If
         If Not isDirExist(base_path & "\" & update_temp_path) Then
-            txtCaptionMsgbox = getConfigValueByKey(Localization.getParserdByKeyValue, "15")
-            txtMessage = getConfigValueByKey(Localization.getParserdByKeyValue, "10") & ":" & vbCrLf & vbCrLf & _
-                         "  • " & getConfigValueByKey(Localization.getParserdByKeyValue, "16")
+            txtCaptionMsgbox = getConfigValueByKey(Localization.getParsedByKeyValue, "15")
+            txtMessage = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & ":" & vbCrLf & vbCrLf & _
+                         "  • " & getConfigValueByKey(Localization.getParsedByKeyValue, "16")
             MsgBox(txtMessage, MsgBoxStyle.Critical, txtCaptionMsgbox)
             ProgramLog.addMessage(error_area & "08 - Starte Update. Temporäres Verzeichnis konnte nicht erstellt werden.")
             cmdBreak_Click()
@@ -404,7 +404,7 @@ Public Class MainForm
             ' Success needs no error and neither update nor upload locked. In the other branch the
             ' lock messages are set one after another, and the error text is set last, so it wins.
             If Not error_flag And update_anaible_flag And upload_anaible_flag Then
-                lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "25")
+                lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "25")
                 Me.Refresh()
 
                 If isDirExist(base_path & "\" & update_temp_path) Then
@@ -412,27 +412,27 @@ Public Class MainForm
                 End If
                 ' Comparing against Nothing means greater than 0.
                 If need_update_counter > Nothing Then
-                    lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "12")
+                    lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "12")
                 Else
-                    lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "28")
+                    lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "28")
                 End If
                 lblItems.Text = ""
                 ProgramLog.addMessage(error_area & "15 - Update. Update erfolgreich abgeschlossen.")
             Else
                 If Not update_anaible_flag And upload_anaible_flag Then
-                    lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParserdByKeyValue, "31")
+                    lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "31")
                     ProgramLog.addMessage(error_area & "16 - Update. Update war gesperrt. Upload war erlaubt.")
                 End If
                 If Not upload_anaible_flag And update_anaible_flag Then
-                    lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParserdByKeyValue, "32")
+                    lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "32")
                     ProgramLog.addMessage(error_area & "17 - Update. Update war erlaubt. Upload war gesperrt.")
                 End If
                 If Not upload_anaible_flag And Not update_anaible_flag Then
-                    lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParserdByKeyValue, "34")
+                    lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "34")
                     ProgramLog.addMessage(error_area & "18 - Update. Update und Upload waren gesperrt.")
                 End If
                 If error_flag Then
-                    lblProcessName.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParserdByKeyValue, "11")
+                    lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "11")
                     ProgramLog.addMessage(error_area & "19 - Update. FEHLER! Mit einem Fehler beendet!")
                 End If
                 ' On failure the log is written even when log_file_save is off.
@@ -455,7 +455,7 @@ Public Class MainForm
     ''' error_flag keeps the later steps from running.
     ''' </summary>
     Sub cmdBreak_Click()
-        lblItems.Text = getConfigValueByKey(Localization.getParserdByKeyValue, "23")
+        lblItems.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "23")
         run_update_flag = False
         error_flag = True
     End Sub

@@ -52,7 +52,7 @@ Module Skinizer
         Dim size As Single
         Dim element_name As String = LCase(FormElement.Name())
         Dim temp As String
-        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "bgcolor")
+        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "bgcolor")
         ' A String compared with Nothing also equals "", so an empty value counts as absent.
         If temp <> Nothing Then
             ' The value is "R;G;B", e.g. "255;128;0". Only the first three parts are read, and
@@ -60,28 +60,28 @@ Module Skinizer
             bgcolor = Split(temp, ";")
             FormElement.BackColor = Color.FromArgb(bgcolor(0), bgcolor(1), bgcolor(2))
         End If
-        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "color")
+        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "color")
         If temp <> Nothing Then
             fgcolor = Split(temp, ";")
             FormElement.ForeColor = Color.FromArgb(fgcolor(0), fgcolor(1), fgcolor(2))
         End If
 
 
-        fontName = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "font")
+        fontName = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "font")
         If fontName = Nothing Then
             fontName = FormElement.Font.Name()
         End If
 
         ' The String result is converted to Single. A missing key gives 0, and like an explicit
         ' "0" it falls back to the current size.
-        size = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "size")
+        size = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "size")
         If size = Nothing Then
             size = FormElement.Font.Size()
         End If
 
         ' "1" turns the style on, any other value turns it off, and a missing key keeps the
         ' current setting. Italic and underline follow the same rule.
-        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "bold")
+        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "bold")
         If temp = Nothing Then
             bold = FormElement.Font.Bold
         Else
@@ -91,7 +91,7 @@ Module Skinizer
             End If
         End If
 
-        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "italic")
+        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "italic")
         If temp = Nothing Then
             italic = FormElement.Font.Italic
         Else
@@ -101,7 +101,7 @@ Module Skinizer
             End If
         End If
 
-        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParserdByKeyValue, element_name & "underline")
+        temp = StringParser.getConfigValueByKey(GlobalVariable.Skinization.getParsedByKeyValue, element_name & "underline")
         If temp = Nothing Then
             underline = FormElement.Font.Underline
         Else

@@ -66,8 +66,8 @@ Module UpdaterKernel
             Else
                 Dim Text, statusText As String
 
-                statusText = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "15")
-                Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "10") & ":" & vbCrLf & vbCrLf & "  • " & StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "17")
+                statusText = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "15")
+                Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "10") & ":" & vbCrLf & vbCrLf & "  • " & StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "17")
 
                 MsgBox(Text, MsgBoxStyle.Critical, statusText)
 
@@ -76,7 +76,7 @@ Module UpdaterKernel
                 Exit Sub
             End If
 
-            MainForm.lblItems.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "21")
+            MainForm.lblItems.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "21")
             MainForm.Refresh()
 
             ProgramLog.addMessage("021 - Protokollliste. Rufe die Protokollliste ab.")
@@ -86,8 +86,8 @@ Module UpdaterKernel
             If isFileExist(base_path & "\" & update_temp_path & "\update_list.upd") = False Then
                 Dim Text, statusText As String
 
-                statusText = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "15")
-                Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "10") & ":" & vbCrLf & vbCrLf & "  • " & StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "18")
+                statusText = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "15")
+                Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "10") & ":" & vbCrLf & vbCrLf & "  • " & StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "18")
 
                 MsgBox(Text, MsgBoxStyle.Critical, statusText)
 
@@ -107,12 +107,12 @@ Module UpdaterKernel
                 Exit Sub
             End If
 
-            MainForm.lblItems.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "22")
+            MainForm.lblItems.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "22")
             MainForm.Refresh()
 
 
-            dataIO.setParserdData = Split(dataIO.getOutputData, vbCrLf)
-            data = dataIO.getParserdData
+            dataIO.setParsedData = Split(dataIO.getOutputData, vbCrLf)
+            data = dataIO.getParsedData
             data_count = data.Length
 
             update_items_counter_max += data_count
@@ -193,7 +193,7 @@ Module UpdaterKernel
         Try
             ProgramLog.addMessage("027 - FTP-Dateiliste. FTP-Dateiliste abrufen.")
 
-            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "29")
+            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "29")
             MainForm.pbStatusAll.Value = 0
             MainForm.pbStatusLine.Value = 0
             MainForm.lblStatusValue.Text = "0%"
@@ -277,7 +277,7 @@ Module UpdaterKernel
                                 End If
                             End If
                             If update_flag = True Then
-                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "5")
+                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "5")
                                 MainForm.lblProcessName.Invalidate()
 
                                 ftp_file_subdir_temp = Replace(ftp_file.getFtp_file_subdir, "/", "aaandtzzz") & "aaandtzzz"
@@ -300,7 +300,7 @@ Module UpdaterKernel
                                     Exit Sub
                                 End If
                             Else
-                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "29")
+                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "29")
                             End If
 
                             MainForm.lblItems.Text = ftp_file.getFtp_file_name
@@ -367,7 +367,7 @@ Module UpdaterKernel
                         ftp_file_subdir_temp = Replace(ftp_file.getFtp_file_subdir, "/", "aaandtzzz") & "aaandtzzz"
 
                         If isFileExist(base_path & "\" & update_temp_path & "\" & ftp_file_subdir_temp & ftp_file.getFtp_file_name) And isInsideFolder(base_path, dateiname) And isInsideFolder(base_path & "\" & update_temp_path, base_path & "\" & update_temp_path & "\" & ftp_file_subdir_temp & ftp_file.getFtp_file_name) Then
-                            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "4")
+                            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "4")
 
                             need_update_counter += 1
                             MainForm.lblNeedUpdate.Text = need_update_name & need_update_counter
@@ -395,7 +395,7 @@ Module UpdaterKernel
                                 Exit Sub
                             End Try
                         Else
-                            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "29")
+                            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "29")
                         End If
 
                         MainForm.lblItems.Text = ftp_file.getFtp_file_name
@@ -465,7 +465,7 @@ Module UpdaterKernel
                         End If
                     End If
 
-                    MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "4")
+                    MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "4")
 
                     If Not action_type = "UPDATE" And Not action_type = "UPLOAD" Then
                         need_update_counter += 1
@@ -525,7 +525,7 @@ Module UpdaterKernel
                         End If
                     End If
                 Else
-                    MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "29")
+                    MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "29")
                 End If
 
                 MainForm.lblItems.Text = Update_Entry.getT_file_path
@@ -614,7 +614,7 @@ Module UpdaterKernel
                                 End If
                             End If
                             If file_change = True Then
-                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "6")
+                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "6")
                                 MainForm.lblProcessName.Invalidate()
 
                                 need_update_counter += 1
@@ -631,7 +631,7 @@ Module UpdaterKernel
                                     Exit Sub
                                 End If
                             Else
-                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "29")
+                                MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "29")
                                 MainForm.lblProcessName.Invalidate()
                             End If
 
@@ -678,7 +678,7 @@ Module UpdaterKernel
         If MainForm.lblProcessName.Text.Length < 50 Then
             MainForm.lblProcessName.Text = MainForm.lblProcessName.Text & "."
         Else
-            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParserdByKeyValue, "29")
+            MainForm.lblProcessName.Text = StringParser.getConfigValueByKey(Localization.getParsedByKeyValue, "29")
 
         End If
         Application.DoEvents()

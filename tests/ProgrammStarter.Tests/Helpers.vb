@@ -22,7 +22,7 @@ Module Helpers
         MainWindow.chkUploadAllowed.Checked = False
         GlobalVariable.Localization.setFilePath = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "updater_i18n", "english.lng")
         GlobalVariable.Localization.readData()
-        GlobalVariable.Localization.setParserdByKeyValue = StringParser.splitStringByKeyValue(GlobalVariable.Localization.getOutputData, vbCrLf)
+        GlobalVariable.Localization.setParsedByKeyValue = StringParser.splitStringByKeyValue(GlobalVariable.Localization.getOutputData, vbCrLf)
         Return folder
     End Function
 
@@ -34,7 +34,7 @@ Module Helpers
     End Property
 
     Public Function Text(ByVal key As String) As String
-        Return StringParser.getConfigValueByKey(GlobalVariable.Localization.getParserdByKeyValue, key)
+        Return StringParser.getConfigValueByKey(GlobalVariable.Localization.getParsedByKeyValue, key)
     End Function
 
     Public Sub WriteFile(ByVal file_path As String, ByVal content As String)

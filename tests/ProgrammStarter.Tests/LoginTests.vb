@@ -3,7 +3,7 @@ Public Class LoginTests
     <Fact>
     Public Sub OkLogsInOnlyWithTheStoredPassword()
         NewProgramFolder()
-        Private_Entry.setParserdByKeyValue = splitStringByKeyValue("[USERS]" & vbCrLf & "alice=" & LCase(getMD5Web("secret")), vbCrLf)
+        Private_Entry.setParsedByKeyValue = splitStringByKeyValue("[USERS]" & vbCrLf & "alice=" & LCase(getMD5Web("secret")), vbCrLf)
         privateentryuser = Nothing
         privateentrypassword = "stale"
         Dim login As New LoginForm

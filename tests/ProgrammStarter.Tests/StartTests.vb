@@ -16,19 +16,19 @@ Public Class StartTests
         Main_Config.readData()
         Assert.Equal(0, InStr(Main_Config.getOutputData, "[MAIN]"))
         Main_Config.setOutputData = getDecodeString(Main_Config.getOutputData, config_encypte_pw)
-        Main_Config.setParserdByKeyValue = splitStringByKeyValue(Main_Config.getOutputData, vbCrLf)
+        Main_Config.setParsedByKeyValue = splitStringByKeyValue(Main_Config.getOutputData, vbCrLf)
         loadAllOptions()
         Program_Main_Config.setFilePath = program_options
         Program_Main_Config.readData()
-        Program_Main_Config.setParserdByKeyValue = splitStringByKeyValue(Program_Main_Config.getOutputData, vbCrLf)
-        lang_mainprogram = getConfigValueByKey(Program_Main_Config.getParserdByKeyValue, program_location_key)
+        Program_Main_Config.setParsedByKeyValue = splitStringByKeyValue(Program_Main_Config.getOutputData, vbCrLf)
+        lang_mainprogram = getConfigValueByKey(Program_Main_Config.getParsedByKeyValue, program_location_key)
         Localization.setFilePath = base_path & "\updater_i18n\" & getLangFileByShortName(lang_mainprogram) & ".lng"
         Localization.readData()
-        Localization.setParserdByKeyValue = splitStringByKeyValue(Localization.getOutputData, vbCrLf)
+        Localization.setParsedByKeyValue = splitStringByKeyValue(Localization.getOutputData, vbCrLf)
         startLocalization()
         Skinization.setFilePath = base_path & "\updater_skins\" & skin & "\style.ini"
         Skinization.readData()
-        Skinization.setParserdByKeyValue = splitStringByKeyValue(Skinization.getOutputData, vbCrLf)
+        Skinization.setParsedByKeyValue = splitStringByKeyValue(Skinization.getOutputData, vbCrLf)
         startSkinization()
 
         Assert.Equal("english", getLangFileByShortName(lang_program))
