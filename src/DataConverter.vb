@@ -31,17 +31,17 @@ Module DataConverter
     ''' <summary>
     ''' Returns a Progressbar value to a specific value and max value
     ''' </summary>
-    Public Function getProgressbarValue(ByVal value As Int64, ByVal max_value As Int64, ByVal max_lenght_value As Int64) As Int64
+    Public Function getProgressbarValue(ByVal value As Int64, ByVal max_value As Int64, ByVal max_length_value As Int64) As Int64
         Dim out_value As Int64
 
         If max_value > 0 Then
-            out_value = ((value * max_lenght_value) / max_value)
+            out_value = ((value * max_length_value) / max_value)
         Else
             out_value = 0
         End If
 
         If out_value < 0 Then out_value = 0
-        If out_value > max_lenght_value Then out_value = max_lenght_value
+        If out_value > max_length_value Then out_value = max_length_value
 
         Return CLng(Math.Round(out_value, 0))
 

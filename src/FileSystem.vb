@@ -51,10 +51,10 @@ Module FileSystem
         End If
     End Function
 
-    Public Function makeDirectory(ByVal direcotry As String) As Boolean
+    Public Function makeDirectory(ByVal directory_path As String) As Boolean
         Dim strCheck As String = Nothing
-        direcotry = Left(direcotry, InStrRev(direcotry, "\"))
-        Dim dir As String() = Split(direcotry, "\")
+        directory_path = Left(directory_path, InStrRev(directory_path, "\"))
+        Dim dir As String() = Split(directory_path, "\")
         If IsArray(dir) Then
             For Each part As String In dir
                 If Not part = Nothing Then

@@ -13,7 +13,7 @@ Module GlobalVariable
     Public Update_List As UpdateProtocol()
 
     'FTP
-    Public FTP_Ptotocol_List As FTP
+    Public FTP_Protocol_List As FTP
     Public FTP_File_List As FTP
 
     'Misc
@@ -39,8 +39,8 @@ Module GlobalVariable
     Public error_flag As Boolean
     Public current_systemtimer As Integer
 
-    Public update_anaible_flag As Boolean
-    Public upload_anaible_flag As Boolean
+    Public update_allowed_flag As Boolean
+    Public upload_allowed_flag As Boolean
     Public upload_dirs As String()
     Public upload_filestype As String()
     Public upload_files As String()
@@ -67,8 +67,8 @@ Module GlobalVariable
     Public log_file_save As Boolean = False
     Public crypt_config As Boolean = True
 
-    Public config_encypte_pw As String = "CONFIG_PASSWORD_PLACEHOLDER"
-    Public db_encypte_pw As String = "DB_PASSWORD_PLACEHOLDER"
+    Public config_encrypt_pw As String = "CONFIG_PASSWORD_PLACEHOLDER"
+    Public db_encrypt_pw As String = "DB_PASSWORD_PLACEHOLDER"
 
     Public automatic_update As Boolean
     Public automatic_upload As Boolean

@@ -44,7 +44,7 @@ Public Class MainForm
 
                 temp_config_data = Nothing
                 temp_config_data = Main_Config.getOutputData
-                Main_Config.setOutputData = getDecodeString(temp_config_data, config_encypte_pw)
+                Main_Config.setOutputData = getDecodeString(temp_config_data, config_encrypt_pw)
             Else
                 If crypt_config Then
                     Dim temp_config_file As New DataIO()
@@ -53,7 +53,7 @@ Public Class MainForm
                     temp_config_data = Nothing
                     temp_config_data = Main_Config.getOutputData
                     temp_config_file.setFilePath = Replace(Main_Config.getFilePath, ".ini", "_crypt.ini")
-                    temp_config_file.setOutputData = getEncodeString(temp_config_data, config_encypte_pw)
+                    temp_config_file.setOutputData = getEncodeString(temp_config_data, config_encrypt_pw)
                     temp_config_file.writeData()
                 End If
             End If
@@ -144,7 +144,7 @@ Public Class MainForm
                     db_data = Nothing
                     db_crypt = Nothing
                     db_data = Private_Entry.getOutputData
-                    db_crypt = getDecodeString(db_data, db_encypte_pw)
+                    db_crypt = getDecodeString(db_data, db_encrypt_pw)
                     Private_Entry.setOutputData = db_crypt
                 Else
                     If crypt_config Then
@@ -156,7 +156,7 @@ Public Class MainForm
                         db_crypt = Nothing
                         db_data = Private_Entry.getOutputData
                         db_data_file.setFilePath = Replace(Private_Entry.getFilePath, ".ini", "_crypt.ini")
-                        db_crypt = getEncodeString(db_data, db_encypte_pw)
+                        db_crypt = getEncodeString(db_data, db_encrypt_pw)
                         db_data_file.setOutputData = db_crypt
                         db_data_file.writeData()
                     End If
@@ -170,8 +170,8 @@ Public Class MainForm
             run_update_flag = False
             update_completed_flag = False
             error_flag = False
-            update_anaible_flag = False
-            upload_anaible_flag = False
+            update_allowed_flag = False
+            upload_allowed_flag = False
             pbStatusLine.Value = 0
             pbStatusAll.Value = 0
             item_counter_max = 0
@@ -323,8 +323,8 @@ Public Class MainForm
         timerControler.Enabled = False
         run_update_flag = True
         error_flag = False
-        update_anaible_flag = True
-        upload_anaible_flag = True
+        update_allowed_flag = True
+        upload_allowed_flag = True
         update_completed_flag = False
         item_counter_max = Nothing
         item_counter = Nothing
@@ -374,24 +374,24 @@ Public Class MainForm
                 ProgramLog.addMessage(error_area & "10 - Update. Einträge aus dem Protokoll verarbeiten.")
                 insertValue(Update_List)
             End If
-            ' The download steps run only while error_flag is False and update_anaible_flag is
+            ' The download steps run only while error_flag is False and update_allowed_flag is
             ' still True. Once either changes, the remaining steps are skipped.
-            If Not error_flag And update_anaible_flag Then
+            If Not error_flag And update_allowed_flag Then
                 ProgramLog.addMessage(error_area & "11 - Update. FTP-Dateiliste abrufen.")
                 getFtpFileList()
             End If
-            If Not error_flag And update_anaible_flag Then
+            If Not error_flag And update_allowed_flag Then
                 ProgramLog.addMessage(error_area & "12 - Update. FTP-Dateien downloaden.")
                 runDownloadFiles()
             End If
-            If Not error_flag And update_anaible_flag Then
+            If Not error_flag And update_allowed_flag Then
                 ProgramLog.addMessage(error_area & "13 - Update. Dateien aus dem temporären Verzeichnis kopieren.")
                 overWriteFiles()
             End If
-            ' Upload depends on upload_anaible_flag and the checkbox, not on update_anaible_flag,
+            ' Upload depends on upload_allowed_flag and the checkbox, not on update_allowed_flag,
             ' so it can run even when the update was blocked.
             upload_has_checked = chkUploadAllowed.Checked
-            If Not error_flag And upload_anaible_flag And upload_has_checked Then
+            If Not error_flag And upload_allowed_flag And upload_has_checked Then
                 ProgramLog.addMessage(error_area & "14 - Update. Dateien auf den Server uploaden.")
                 runUploadFiles()
             End If
@@ -403,7 +403,7 @@ Public Class MainForm
             lblItems.Text = ""
             ' Success needs no error and neither update nor upload locked. In the other branch the
             ' lock messages are set one after another, and the error text is set last, so it wins.
-            If Not error_flag And update_anaible_flag And upload_anaible_flag Then
+            If Not error_flag And update_allowed_flag And upload_allowed_flag Then
                 lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "25")
                 Me.Refresh()
 
@@ -419,15 +419,15 @@ Public Class MainForm
                 lblItems.Text = ""
                 ProgramLog.addMessage(error_area & "15 - Update. Update erfolgreich abgeschlossen.")
             Else
-                If Not update_anaible_flag And upload_anaible_flag Then
+                If Not update_allowed_flag And upload_allowed_flag Then
                     lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "31")
                     ProgramLog.addMessage(error_area & "16 - Update. Update war gesperrt. Upload war erlaubt.")
                 End If
-                If Not upload_anaible_flag And update_anaible_flag Then
+                If Not upload_allowed_flag And update_allowed_flag Then
                     lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "32")
                     ProgramLog.addMessage(error_area & "17 - Update. Update war erlaubt. Upload war gesperrt.")
                 End If
-                If Not upload_anaible_flag And Not update_anaible_flag Then
+                If Not upload_allowed_flag And Not update_allowed_flag Then
                     lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "10") & " - " & getConfigValueByKey(Localization.getParsedByKeyValue, "34")
                     ProgramLog.addMessage(error_area & "18 - Update. Update und Upload waren gesperrt.")
                 End If

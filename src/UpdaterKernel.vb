@@ -62,7 +62,7 @@ Module UpdaterKernel
             End If
 
             If Not ftp_adress = Nothing And Not ftp_user = Nothing And Not ftp_password = Nothing Then
-                FTP_Ptotocol_List = New FTP(ftp_adress, ftp_user, ftp_password, "FileList/update_list.upd", base_path & "\" & update_temp_path & "\update_list.upd", False)
+                FTP_Protocol_List = New FTP(ftp_adress, ftp_user, ftp_password, "FileList/update_list.upd", base_path & "\" & update_temp_path & "\update_list.upd", False)
             Else
                 Dim Text, statusText As String
 
@@ -81,7 +81,7 @@ Module UpdaterKernel
 
             ProgramLog.addMessage("021 - Protokollliste. Rufe die Protokollliste ab.")
 
-            FTP_Ptotocol_List.ftpDownload()
+            FTP_Protocol_List.ftpDownload()
 
             If isFileExist(base_path & "\" & update_temp_path & "\update_list.upd") = False Then
                 Dim Text, statusText As String
@@ -454,14 +454,14 @@ Module UpdaterKernel
 
                     If action_type = "UPDATE" Then
                         If UCase(Update_Entry.getS_source) = "STOP" Then
-                            update_anaible_flag = False
+                            update_allowed_flag = False
                         End If
                     End If
 
                     If action_type = "UPLOAD" Then
                         If UCase(Update_Entry.getS_source) = "STOP" Then
                             MainForm.pbNotUpload.Visible = True
-                            upload_anaible_flag = False
+                            upload_allowed_flag = False
                         End If
                     End If
 

@@ -29,7 +29,7 @@ Public Class LoginTests
         Dim folder As String = NewProgramFolder()
         Dim copy As New DataIO()
         copy.setFilePath = base_path & "\updater_options\db_crypt.ini"
-        copy.setOutputData = getEncodeString("[USERS]" & vbCrLf & "alice=abc" & vbCrLf & "bob=def", db_encypte_pw)
+        copy.setOutputData = getEncodeString("[USERS]" & vbCrLf & "alice=abc" & vbCrLf & "bob=def", db_encrypt_pw)
         Directory.CreateDirectory(Path.Combine(folder, "updater_options"))
         copy.writeData()
 
@@ -37,7 +37,7 @@ Public Class LoginTests
         read.setFilePath = copy.getFilePath
         read.readData()
         Assert.Equal(0, InStr(read.getOutputData, "[USERS]"))
-        Dim users As Array = splitStringByKeyValue(getDecodeString(read.getOutputData, db_encypte_pw), vbCrLf)
+        Dim users As Array = splitStringByKeyValue(getDecodeString(read.getOutputData, db_encrypt_pw), vbCrLf)
         Assert.Equal("abc", getConfigValueByKey(users, "alice"))
         Assert.Equal("def", getConfigValueByKey(users, "bob"))
     End Sub

@@ -9,13 +9,13 @@ Public Class StartTests
         Dim plain As String = "[MAIN]" & vbCrLf & "location=english" & vbCrLf & "skin=blue" & vbCrLf & "systemtimer=5000" & vbCrLf &
                               "programoptions=" & Path.Combine(folder, "main.ini") & vbCrLf & "programlocationkey=lang" & vbCrLf &
                               "uploaddirs=saves;profile" & vbCrLf & "automaticupdate=1"
-        WriteFile(Path.Combine(folder, "updater_options", "config.ini"), Cryptography.getEncodeString(plain, config_encypte_pw))
+        WriteFile(Path.Combine(folder, "updater_options", "config.ini"), Cryptography.getEncodeString(plain, config_encrypt_pw))
 
         ' MainForm_Load's steps, in its order
         Main_Config.setFilePath = base_path & "\updater_options\config.ini"
         Main_Config.readData()
         Assert.Equal(0, InStr(Main_Config.getOutputData, "[MAIN]"))
-        Main_Config.setOutputData = getDecodeString(Main_Config.getOutputData, config_encypte_pw)
+        Main_Config.setOutputData = getDecodeString(Main_Config.getOutputData, config_encrypt_pw)
         Main_Config.setParsedByKeyValue = splitStringByKeyValue(Main_Config.getOutputData, vbCrLf)
         loadAllOptions()
         Program_Main_Config.setFilePath = program_options
