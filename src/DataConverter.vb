@@ -43,7 +43,7 @@ Module DataConverter
         If out_value < 0 Then out_value = 0
         If out_value > max_length_value Then out_value = max_length_value
 
-        Return CLng(Math.Round(out_value, 0))
+        Return out_value
 
     End Function
 
@@ -57,8 +57,7 @@ Module DataConverter
                 If i > source.Length - 1 Then Exit For
                 If source(i) = Nothing Or source(i) = "" Then
 
-                    Dim new_index As Int64 = i
-                    For j As Int64 = new_index + 1 To source.Length - 1
+                    For j As Int64 = i + 1 To source.Length - 1
                         source(j - 1) = source(j)
                     Next
 

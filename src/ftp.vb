@@ -115,7 +115,7 @@ Public Class FTP
             Dim i As Long
             getIndexForFtpFileInfo = -1
             For i = 0 To ftp_file_list.Length - 1
-                If Not ftp_file_list(CInt(i)) Is Nothing AndAlso ftp_file_list(CInt(i)).getFtp_file_name = file_name Then
+                If Not ftp_file_list(i) Is Nothing AndAlso ftp_file_list(i).getFtp_file_name = file_name Then
                     getIndexForFtpFileInfo = i
                     Exit For
                 End If
@@ -127,7 +127,6 @@ Public Class FTP
 
     'SUB- Upload file
     Public Function ftpUpload() As Boolean
-        Dim func_error As Boolean = False
         Try
             ' Backslashes in the online path become "/" for the URL. Failures are logged as 046,
             ' set error_flag and return False.
@@ -142,7 +141,6 @@ Public Class FTP
 
     'SUB- Upload file
     Public Function ftpUploadWeb() As Boolean
-        Dim func_error As Boolean = False
         Dim stream As System.IO.Stream = Nothing
         Dim ftpstream As System.IO.FileStream = Nothing
         Dim ftpresponse As System.Net.FtpWebResponse = Nothing
@@ -192,7 +190,6 @@ Public Class FTP
 
     'Function- Download file
     Public Function ftpDownload() As Boolean
-        Dim func_error As Boolean = False
         Try
             ' The online path goes into the URL unchanged here, so it must already use "/". A file
             ' left at the local path by an earlier run is replaced.
@@ -297,9 +294,9 @@ Public Class FTP
                             ' Reached only if the private filter is off, or the name lacks the
                             ' marker, or the name holds both marker and user and user and password
                             ' are set.
-                            file_array_ftp(CInt(arr_element_ftp)) = newFtpFileInfo
+                            file_array_ftp(arr_element_ftp) = newFtpFileInfo
                             'Größe ermitteln
-                            file_array_ftp(CInt(arr_element_ftp)).setFtp_file_size = CLng((file_list(4)))
+                            file_array_ftp(arr_element_ftp).setFtp_file_size = CLng(file_list(4))
                             'Layout 1: <permission><user?><user-group?><filesize><day><month><time><filename>
                             'Layout 2: <permission><user?><user-group?><filesize><day><month><year><filename>
                             If file_list.Length = 10 Then
@@ -313,22 +310,22 @@ Public Class FTP
                                     ' current year, or the one before for a date still ahead, and
                                     ' seconds 00. For example, tokens "Mar", "5", "12:30" give
                                     ' "Mar/5/<this year> 12:30:00".
-                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = Date.Parse(file_list(5) & "/" & file_list(6) & "/" & CStr(Now.Year) & " " & file_list(7) & ":00", Globalization.CultureInfo.InvariantCulture)
-                                    If file_array_ftp(CInt(arr_element_ftp)).getFtp_file_date > Now.AddDays(1) Then file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = file_array_ftp(CInt(arr_element_ftp)).getFtp_file_date.AddYears(-1)
+                                    file_array_ftp(arr_element_ftp).setFtp_file_date = Date.Parse(file_list(5) & "/" & file_list(6) & "/" & Now.Year & " " & file_list(7) & ":00", Globalization.CultureInfo.InvariantCulture)
+                                    If file_array_ftp(arr_element_ftp).getFtp_file_date > Now.AddDays(1) Then file_array_ftp(arr_element_ftp).setFtp_file_date = file_array_ftp(arr_element_ftp).getFtp_file_date.AddYears(-1)
                                 Else
                                     ' The year form carries no time, so a fixed 01:00:00 AM is
                                     ' used.
-                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_date = Date.Parse(file_list(5) & "/" & file_list(6) & "/" & file_list(7) & " 01:00:00 AM", Globalization.CultureInfo.InvariantCulture)
+                                    file_array_ftp(arr_element_ftp).setFtp_file_date = Date.Parse(file_list(5) & "/" & file_list(6) & "/" & file_list(7) & " 01:00:00 AM", Globalization.CultureInfo.InvariantCulture)
                                 End If
                                 ' "none" is the placeholder ftpGetOnlyFiles inserts for root-level
                                 ' files, so those keep subdir Nothing.
                                 If file_list(8) <> "none" Then
-                                    file_array_ftp(CInt(arr_element_ftp)).setFtp_file_subdir = file_list(8)
+                                    file_array_ftp(arr_element_ftp).setFtp_file_subdir = file_list(8)
                                 End If
                             End If
                             ' The index advances only for kept entries, so each ReDim Preserve
                             ' grows the array by exactly one.
-                            arr_element_ftp += CLng(1)
+                            arr_element_ftp += 1
                             updateProgressBar()
                         End If
                     End If
@@ -417,9 +414,9 @@ Public Class FTP
                         'Get file
                         file_buffer = ftpStreamReader.ReadLine
                         'Datei zu Inhalt File Transfer aufnehmen
-                        ReDim Preserve file_array_ftp(CInt(arr_element_ftp))
-                        file_array_ftp(CInt(arr_element_ftp)) = file_buffer
-                        arr_element_ftp += CLng(1)
+                        ReDim Preserve file_array_ftp(arr_element_ftp)
+                        file_array_ftp(arr_element_ftp) = file_buffer
+                        arr_element_ftp += 1
                     End While
                 End If
             End Using
