@@ -94,11 +94,9 @@ Public Class DataIO
             setOutputData = Nothing
         Else
             Dim fstream As FileStream = Nothing
-            Dim oldFStream As Exception
             Try
                 fstream = New FileStream(file_path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Catch ex As Exception
-                oldFStream = ex
                 Try
                     fstream = New FileStream(new_path, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Catch ex2 As Exception
@@ -129,13 +127,11 @@ Public Class DataIO
 
     Public Sub writeData()
         Dim fstream As FileStream = Nothing
-        Dim oldFStream As Exception
         Try
             ' Create truncates an existing file; if neither path opens, nothing is written, the
             ' error is logged and error_flag is set.
             fstream = New FileStream(file_path, FileMode.Create, FileAccess.Write, FileShare.Read)
         Catch fex As Exception
-            oldFStream = fex
             Try
                 fstream = New FileStream(new_path, FileMode.Create, FileAccess.Write, FileShare.Read)
             Catch fex2 As Exception

@@ -40,20 +40,13 @@ Public Class MainForm
             ' beside it (config.ini becomes config_crypt.ini). The file that was read is left as
             ' it is.
             If InStr(Main_Config.getOutputData, "[MAIN]") = 0 Then
-                Dim temp_config_data As String
-
-                temp_config_data = Nothing
-                temp_config_data = Main_Config.getOutputData
-                Main_Config.setOutputData = getDecodeString(temp_config_data, config_encrypt_pw)
+                Main_Config.setOutputData = getDecodeString(Main_Config.getOutputData, config_encrypt_pw)
             Else
                 If crypt_config Then
                     Dim temp_config_file As New DataIO()
-                    Dim temp_config_data As String
 
-                    temp_config_data = Nothing
-                    temp_config_data = Main_Config.getOutputData
                     temp_config_file.setFilePath = Replace(Main_Config.getFilePath, ".ini", "_crypt.ini")
-                    temp_config_file.setOutputData = getEncodeString(temp_config_data, config_encrypt_pw)
+                    temp_config_file.setOutputData = getEncodeString(Main_Config.getOutputData, config_encrypt_pw)
                     temp_config_file.writeData()
                 End If
             End If
@@ -138,26 +131,13 @@ Public Class MainForm
                 ' in memory, otherwise an encrypted "_crypt.ini" copy is written when crypt_config
                 ' is set.
                 If InStr(Private_Entry.getOutputData, "[USERS]") = 0 Then
-                    Dim db_data As String
-                    Dim db_crypt As String
-
-                    db_data = Nothing
-                    db_crypt = Nothing
-                    db_data = Private_Entry.getOutputData
-                    db_crypt = getDecodeString(db_data, db_encrypt_pw)
-                    Private_Entry.setOutputData = db_crypt
+                    Private_Entry.setOutputData = getDecodeString(Private_Entry.getOutputData, db_encrypt_pw)
                 Else
                     If crypt_config Then
                         Dim db_data_file As New DataIO()
-                        Dim db_data As String
-                        Dim db_crypt As String
 
-                        db_data = Nothing
-                        db_crypt = Nothing
-                        db_data = Private_Entry.getOutputData
                         db_data_file.setFilePath = Replace(Private_Entry.getFilePath, ".ini", "_crypt.ini")
-                        db_crypt = getEncodeString(db_data, db_encrypt_pw)
-                        db_data_file.setOutputData = db_crypt
+                        db_data_file.setOutputData = getEncodeString(Private_Entry.getOutputData, db_encrypt_pw)
                         db_data_file.writeData()
                     End If
                 End If
@@ -202,10 +182,7 @@ Public Class MainForm
             Me.Focus()
 
             If privateentryuse Then
-                Dim privateusername As String
-
-                privateusername = Nothing
-                privateusername = getConfigValueByKey(Private_Entry.getParsedByKeyValue, privateentryuser)
+                Dim privateusername As String = getConfigValueByKey(Private_Entry.getParsedByKeyValue, privateentryuser)
 
                 ' If the check fails or no value is stored, the login form is shown and the
                 ' countdown timer stays off here.
@@ -286,8 +263,6 @@ Public Class MainForm
     End Sub
 
     Private Sub cmdProgramStart_Click() Handles cmdProgramStart.Click
-        Dim pid_save As Long = Nothing
-
         ' The timer is stopped first. Declining the prompt or a missing exe leaves the automatic
         ' start stopped.
         timerControler.Enabled = False
@@ -317,8 +292,6 @@ Public Class MainForm
     Private Sub cmdUpdate_Click() Handles cmdUpdate.Click
         Dim txtMessage As String
         Dim txtCaptionMsgbox As String
-        ' Nothing sets these counters to 0.
-        Dim upload_has_checked As Boolean = Nothing
 
         timerControler.Enabled = False
         run_update_flag = True
@@ -326,21 +299,21 @@ Public Class MainForm
         update_allowed_flag = True
         upload_allowed_flag = True
         update_completed_flag = False
-        item_counter_max = Nothing
-        item_counter = Nothing
-        update_items_counter_max = Nothing
-        update_items_counter = Nothing
-        protocol_updates_counter = Nothing
-        protocol_insert_counter = Nothing
-        protocol_uploads_counter = Nothing
-        need_update_counter = Nothing
+        item_counter_max = 0
+        item_counter = 0
+        update_items_counter_max = 0
+        update_items_counter = 0
+        protocol_updates_counter = 0
+        protocol_insert_counter = 0
+        protocol_uploads_counter = 0
+        need_update_counter = 0
         current_systemtimer = systemtimer
         ' This empties the change list left by any earlier run.
         Array.Resize(Update_List, 0)
         lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "3")
         lblItems.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "19")
-        pbStatusLine.Value = Nothing
-        pbStatusAll.Value = Nothing
+        pbStatusLine.Value = 0
+        pbStatusAll.Value = 0
         lblStatusValue.Text = "0%"
         lblItemsCounter.Text = task_name
         lblNeedUpdate.Text = need_update_name
@@ -390,15 +363,14 @@ Public Class MainForm
             End If
             ' Upload depends on upload_allowed_flag and the checkbox, not on update_allowed_flag,
             ' so it can run even when the update was blocked.
-            upload_has_checked = chkUploadAllowed.Checked
-            If Not error_flag And upload_allowed_flag And upload_has_checked Then
+            If Not error_flag And upload_allowed_flag And chkUploadAllowed.Checked Then
                 ProgramLog.addMessage(error_area & "14 - Update. Dateien auf den Server uploaden.")
                 runUploadFiles()
             End If
             pbStatusLine.Value = 1000
             pbStatusAll.Value = 1000
             lblItemsCounter.Text = task_name & update_items_counter_max & " / " & update_items_counter_max
-            lblStatusValue.Text = Math.Round(100) & "%"
+            lblStatusValue.Text = "100%"
             lblTimeRemain.Text = time_remain_name & "-"
             lblItems.Text = ""
             ' Success needs no error and neither update nor upload locked. In the other branch the
@@ -410,8 +382,7 @@ Public Class MainForm
                 If isDirExist(base_path & "\" & update_temp_path) Then
                     Directory.Delete(base_path & "\" & update_temp_path, True)
                 End If
-                ' Comparing against Nothing means greater than 0.
-                If need_update_counter > Nothing Then
+                If need_update_counter > 0 Then
                     lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "12")
                 Else
                     lblProcessName.Text = getConfigValueByKey(Localization.getParsedByKeyValue, "28")

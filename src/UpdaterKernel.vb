@@ -228,7 +228,6 @@ Module UpdaterKernel
         Dim ftp_data As FTPFileInfo() = Nothing
         Dim ftp_file As FTPFileInfo
         Dim pg_value As Short = 0
-        Dim time_remain As String
         Dim ftp_file_subdir_temp As String = Nothing
         Dim ftp_file_name_temp As String = Nothing
         Dim file_is_privat As Boolean = False
@@ -310,8 +309,7 @@ Module UpdaterKernel
                             MainForm.lblItemsCounter.Text = task_name & update_items_counter & " / " & update_items_counter_max
                             MainForm.lblItemsCounter.Invalidate()
 
-                            time_remain = getRemainTime(StartTime, update_items_counter, update_items_counter_max)
-                            MainForm.lblTimeRemain.Text = time_remain_name & time_remain
+                            MainForm.lblTimeRemain.Text = time_remain_name & getRemainTime(StartTime, update_items_counter, update_items_counter_max)
                             MainForm.lblTimeRemain.Invalidate()
 
 
@@ -553,8 +551,6 @@ Module UpdaterKernel
 
     Sub runUploadFiles()
         Dim local_file As String
-        Dim reload_file As System.IO.FileInfo
-        Dim filesize As Long = 1
         Dim file_change As Boolean = False
         Dim ftp As FTP
         Dim ftp_data As FTPFileInfo()
@@ -595,8 +591,6 @@ Module UpdaterKernel
                                 If IsArray(ftp_data) = True Then
                                     Dim temp_file_path As String
 
-                                    reload_file = New System.IO.FileInfo(local_file)
-                                    filesize = reload_file.Length
                                     file_change = True
 
                                     For Each ftp_file As FTPFileInfo In ftp_data
